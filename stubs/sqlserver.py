@@ -6,7 +6,7 @@ beside it); the catalog of databases and their files lives in DATA/catalog.json.
 statements that the SMO stand-in sends (attach, detach, drop, backup, restore, kill, catalog
 queries); any other statement goes to the session's database in SQLite as it is.
 Paths are taken Windows-style, as SQL Server takes them: \\tmp\\x\\Ventas.mdf is /tmp/x/Ventas.mdf."""
-import argparse, itertools, json, os, re, socket, socketserver, sqlite3, struct, threading, zipfile
+import argparse, itertools, json, os, re, signal, socket, socketserver, sqlite3, struct, threading, zipfile
 
 COLLATION = b"\x09\x04\xd0\x00\x34"
 LOCK = threading.RLock()
@@ -396,6 +396,7 @@ if __name__ == "__main__":
     tds = socketserver.ThreadingTCPServer((ARGS.host, ARGS.port), Session)
     browser = socketserver.UDPServer((ARGS.host, ARGS.browser_port), Browser)
     threading.Thread(target=browser.serve_forever, daemon=True).start()
+    signal.signal(signal.SIGTERM, signal.default_int_handler)  # stop as on Ctrl+C
     print(f"SQL Server stand-in {ARGS.name}\\{ARGS.instance} on {ARGS.host}:{ARGS.port}", flush=True)
     try:
         tds.serve_forever()

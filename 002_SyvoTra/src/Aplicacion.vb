@@ -19,7 +19,6 @@ Public Module Aplicacion
 
   Public Sub Main()
     CargarIni()
-    Application.EnableVisualStyles()
     Using frm As New frmINI
       frm.ShowDialog()
     End Using
