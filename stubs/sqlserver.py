@@ -110,7 +110,8 @@ def result_set(columns, rows):
         out += b"\xd1"
         for kind, v in zip(kinds, row):
             if kind == "s":
-                out += b"\xff\xff" if v is None else struct.pack("<H", len(str(v)) * 2) + str(v).encode("utf-16le")
+                text = b"" if v is None else str(v).encode("utf-16le")
+                out += b"\xff\xff" if v is None else struct.pack("<H", len(text)) + text
             elif v is None:
                 out += b"\x00"
             else:
@@ -127,7 +128,7 @@ class Session(socketserver.BaseRequestHandler):
         try:
             while True:
                 kind, data = self.read()
-                if kind == 0x12:
+                if kind == 0x12:  # PRELOGIN: VERSION 15.0.2000, ENCRYPTION 2 (not supported)
                     self.send(bytes([0, 0, 11, 0, 6, 1, 0, 17, 0, 1, 0xFF, 15, 0, 0x07, 0xD0, 0, 0, 2]))
                 elif kind == 0x10:
                     self.answer(lambda: self.login(data))
