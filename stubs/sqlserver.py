@@ -77,6 +77,11 @@ def value(token, params):
     return int(token)
 
 
+def named(args, params):
+    """The "@name = value" arguments of an EXEC, by lower-case name."""
+    return {k.lower(): value(v, params) for k, v in re.findall(r"@(\w+)\s*=\s*" + ARG, args)}
+
+
 def bvarchar(text):
     return bytes([len(text)]) + text.encode("utf-16le")
 
@@ -185,9 +190,10 @@ class Session(socketserver.BaseRequestHandler):
         password = bytes(((b ^ 0xA5) & 0x0F) << 4 | (b ^ 0xA5) >> 4 for b in field(2)).decode("utf-16le")
         if (user, password) != (ARGS.user, ARGS.password):
             raise SqlError(18456, f"Login failed for user '{user}'.", 14)
-        db = CATALOG.find(field(8).decode("utf-16le") or "master")
+        asked = field(8).decode("utf-16le") or "master"
+        db = CATALOG.find(asked)
         if db is None:
-            raise SqlError(4060, f'Cannot open database "{field(8).decode("utf-16le")}" requested by the login. The login failed.', 11)
+            raise SqlError(4060, f'Cannot open database "{asked}" requested by the login. The login failed.', 11)
         self.db = db
         env_db = struct.pack("<B", 1) + bvarchar(db) + bvarchar("master")
         env_collation = bytes([7, 5]) + COLLATION + b"\x00"
@@ -281,15 +287,16 @@ class Session(socketserver.BaseRequestHandler):
             raise SqlError(6106, f"Process ID {spid} is not an active process ID.")
         session.request.shutdown(socket.SHUT_RDWR)
 
-    def procedure(self, params, name, args):
-        args = {k.lower(): value(v, params) for k, v in re.findall(r"@(\w+)\s*=\s*" + ARG, args)}
-        if name.lower() == "sp_detach_db":
-            db = self.existing(args.get("dbname"), 15010, "The database '{}' does not exist. Supply a valid database name.")
-            if db == "master":
-                raise SqlError(7940, "System databases master, model, msdb, and tempdb cannot be detached.")
-            self.in_use(db, 3703, "Cannot detach the database '{}' because it is currently in use.")
-            del CATALOG.dbs[db]
-            return CATALOG.save()
+    def detach(self, params, args):
+        db = self.existing(named(args, params).get("dbname"), 15010, "The database '{}' does not exist. Supply a valid database name.")
+        if db == "master":
+            raise SqlError(7940, "System databases master, model, msdb, and tempdb cannot be detached.")
+        self.in_use(db, 3703, "Cannot detach the database '{}' because it is currently in use.")
+        del CATALOG.dbs[db]
+        CATALOG.save()
+
+    def attach(self, params, args):
+        args = named(args, params)
         name = args.get("dbname")
         if CATALOG.find(name):
             raise SqlError(1801, f"Database '{name}' already exists. Choose a different database name.")
@@ -297,8 +304,9 @@ class Session(socketserver.BaseRequestHandler):
         for path in paths:
             if not os.path.isfile(local(path)):
                 raise SqlError(5120, f'Unable to open the physical file "{path}". Operating system error 2: "The system cannot find the file specified."')
-            if CATALOG.owner(path):
-                raise SqlError(5120, f'Unable to open the physical file "{path}". It is in use by database \'{CATALOG.owner(path)}\'.')
+            owner = CATALOG.owner(path)
+            if owner:
+                raise SqlError(5120, f'Unable to open the physical file "{path}". It is in use by database \'{owner}\'.')
         files = [[re.split(r"[\\/]", p)[-1].rsplit(".", 1)[0], p, int(p.lower().endswith(".ldf"))] for p in paths]
         if not any(f[2] for f in files):  # no log given: SQL Server builds a new one beside the data file
             files.append([files[0][0] + "_log", paths[0][:-4] + "_log.ldf", 1])
@@ -346,8 +354,9 @@ class Session(socketserver.BaseRequestHandler):
                 self.in_use(db, 3101, "Exclusive access could not be obtained because the database '{}' is in use.")
             files = [[logical, moves.get(logical, physical), kind] for logical, physical, kind in backup["files"]]
             for _, physical, _ in files:
-                if CATALOG.owner(physical, but=db):
-                    raise SqlError(1834, f"The file '{physical}' cannot be overwritten. It is being used by database '{CATALOG.owner(physical, but=db)}'.")
+                owner = CATALOG.owner(physical, but=db)
+                if owner:
+                    raise SqlError(1834, f"The file '{physical}' cannot be overwritten. It is being used by database '{owner}'.")
             for i, (_, physical, _) in enumerate(files):
                 with open(local(physical), "wb") as f:
                     f.write(z.read(str(i)))
@@ -361,7 +370,8 @@ STATEMENTS = [
     (r"SELECT name, physical_name, type FROM sys\.master_files WHERE database_id = DB_ID\(" + ARG + r"\)", Session.files),
     (r"SELECT session_id FROM sys\.dm_exec_sessions WHERE database_id = DB_ID\(" + ARG + r"\)", Session.sessions),
     (r"KILL\s+(\d+)", Session.kill),
-    (r"EXEC(?:UTE)?\s+(sp_attach_db|sp_detach_db)\s+(.*)", Session.procedure),
+    (r"EXEC(?:UTE)?\s+sp_attach_db\s+(.*)", Session.attach),
+    (r"EXEC(?:UTE)?\s+sp_detach_db\s+(.*)", Session.detach),
     (r"DROP DATABASE\s+\[((?:[^\]]|\]\])+)\]", Session.drop),
     (r"BACKUP DATABASE\s+" + ARG + r"\s+TO\s+DISK\s*=\s*" + ARG, Session.backup),
     (r"RESTORE DATABASE\s+" + ARG + r"\s+FROM\s+DISK\s*=\s*" + ARG + r"\s+WITH\s+(.*)", Session.restore),
