@@ -332,8 +332,7 @@ namespace LanraFen
             {
                 ProjectData.SetProjectError(exception2);
                 Exception exception = exception2;
-                // Unlike the other operations, the connection is not disconnected on this failure
-                // path.
+                server.ConnectionContext.Disconnect();
                 str = "#Error realizando copia de la base :" + sNombreBase + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;

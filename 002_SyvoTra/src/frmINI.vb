@@ -148,6 +148,7 @@ Public Class frmINI
       SqlDR.Close()
     Catch ex
       cbTiendas.Text = ""
+      SqlConnection.Close()
       Exit Sub
     End Try
     SqlConnection.Close()
@@ -224,7 +225,7 @@ Public Class frmINI
 
     If cbTiendas.Text = "" Then Exit Sub
 
-    sTienda = Mid(cbTiendas.Text, 1, InStr(cbTiendas.Text, "-") - 1)
+    sTienda = Split(cbTiendas.Text, "-")(0)
     StrSql = StrSql & "@NumeroDeTienda"
 
 
@@ -248,6 +249,7 @@ Public Class frmINI
       SqlDR.Close()
     Catch ex
       cbCajas.Text = ""
+      SqlConnection.Close()
       Exit Sub
     End Try
     SqlConnection.Close()
@@ -292,8 +294,8 @@ Public Class frmINI
           IniEscritura.WriteString("UltimaEmpresa", "Usuario", txUsuario.Text)
           IniEscritura.WriteString("UltimaEmpresa", "Password", txPassword.Text)
           IniEscritura.WriteString("UltimaEmpresa", "BaseDeDatos", cbBases.Text)
-          IniEscritura.WriteInteger("Tienda", "NumeroDeTienda", CInt(Mid(cbTiendas.Text, 1, InStr(cbTiendas.Text, "-") - 1)))
-          IniEscritura.WriteInteger("Caja", "NumeroDeCaja", CInt(Mid(cbCajas.Text, 1, InStr(cbCajas.Text, "-") - 1)))
+          IniEscritura.WriteInteger("Tienda", "NumeroDeTienda", CInt(Split(cbTiendas.Text, "-")(0)))
+          IniEscritura.WriteInteger("Caja", "NumeroDeCaja", CInt(Split(cbCajas.Text, "-")(0)))
           IniEscritura.WriteString("Caja", "Resolucion", cbResolucion.Text)
           DevExpress.XtraEditors.XtraMessageBox.Show(Aplicacion.CadenaTraducida(Me.Name, "msg.Aviso"), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
 

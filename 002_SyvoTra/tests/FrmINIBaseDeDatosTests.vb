@@ -98,6 +98,11 @@ Public Class FrmINIBaseDeDatosTests
               frm.cbTiendas.Text = "1 - Centro"
               Entrar(frm.cbCajas)
               Assert.Equal({"1 - Caja 1", "2 - Caja 2"}, Lista(frm.cbCajas))
+
+              Entrar(frm.cbTiendas)
+              frm.cbTiendas.Text = "2"
+              Entrar(frm.cbCajas)
+              Assert.Equal({"1 - Caja Puerto"}, Lista(frm.cbCajas))
             End Sub)
   End Sub
 

@@ -68,7 +68,7 @@ Public Class FrmINITests
                                   f.txPassword.Text = "clave"
                                   f.cbBases.Text = "Ventas"
                                   f.cbTiendas.Text = "1 - Centro"
-                                  f.cbCajas.Text = "2 - Caja 2"
+                                  f.cbCajas.Text = "2"
                                   f.cbResolucion.Text = "1024x768"
                                   f.pnbAceptar.PerformClick()
                                 End Sub)
