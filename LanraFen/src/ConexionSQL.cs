@@ -3,7 +3,6 @@ using Microsoft.SqlServer.Management.Smo;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
-using System.Collections;
 using System.Collections.Specialized;
 using System.Data;
 using System.Diagnostics;
@@ -40,10 +39,9 @@ namespace LanraFen
                 str = server.Databases[sBase].PrimaryFilePath;
                 server.ConnectionContext.Disconnect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error obteniendo path: " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -57,30 +55,25 @@ namespace LanraFen
         /// </summary>
         public int BasesCount(string sServidor, string sUsuario, string sPass = "")
         {
-            int num;
+            int intBases;
             Server server = new Server()
             {
                 ConnectionContext = { ServerInstance = sServidor, LoginSecure = false, Login = sUsuario, Password = sPass }
             };
             try
             {
-                long count;
                 server.ConnectionContext.Connect();
-                count = server.Databases.Count;
+                intBases = server.Databases.Count;
                 server.ConnectionContext.Disconnect();
-                // The checked cast throws OverflowException above int.MaxValue, which the catch
-                // turns into 0.
-                num = checked((int)count);
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
-                num = 0;
+                intBases = 0;
                 ProjectData.ClearProjectError();
             }
-            return num;
+            return intBases;
         }
 
         /// <summary>
@@ -99,10 +92,9 @@ namespace LanraFen
             {
                 server.ConnectionContext.Connect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;
@@ -112,35 +104,33 @@ namespace LanraFen
                 // Takes the text after the last backslash, e.g. "C:\Data\Ventas.mdf" gives
                 // "Ventas.mdf". With no backslash, InStrRev gives 0 and Mid starts at 1, so the
                 // whole path is kept.
-                string item = Conversions.ToString(Strings.Mid(sRutaBaseOrigen, checked(Strings.InStrRev(sRutaBaseOrigen, @"\", -1, CompareMethod.Binary) + 1)));
+                string sNombre = Strings.Mid(sRutaBaseOrigen, Strings.InStrRev(sRutaBaseOrigen, @"\") + 1);
                 // Assumes a four-character extension such as ".mdf": "C:\Data\Ventas.mdf" gives
                 // "C:\Data\Ventas_log.ldf". A path shorter than four characters makes Mid throw,
                 // which the catch reports as an attach error.
-                string str3 = Conversions.ToString(Strings.Mid(sRutaBaseOrigen, 1, checked(Strings.Len(sRutaBaseOrigen) - 4))) + "_log.ldf";
-                item = Conversions.ToString(Strings.Mid(item, 1, checked(Strings.Len(item) - 4)));
+                string sRutaLog = Strings.Mid(sRutaBaseOrigen, 1, Strings.Len(sRutaBaseOrigen) - 4) + "_log.ldf";
+                sNombre = Strings.Mid(sNombre, 1, Strings.Len(sNombre) - 4);
                 StringCollection filesToAttach = new StringCollection();
                 filesToAttach.Add(sRutaBaseOrigen);
                 // The log file is optional; without it only the data file is passed and SQL Server
                 // decides how to handle the log.
-                if (File.Exists(str3))
+                if (File.Exists(sRutaLog))
                 {
-                    filesToAttach.Add(str3);
+                    filesToAttach.Add(sRutaLog);
                 }
-                // A binary comparison with "" treats a null sNombreBase as empty too, so null also
-                // falls back to the derived name.
-                if (Operators.CompareString(sNombreBase, "", false) == 0)
+                // A null sNombreBase falls back to the derived name too.
+                if (string.IsNullOrEmpty(sNombreBase))
                 {
-                    server.AttachDatabase(item, filesToAttach);
+                    server.AttachDatabase(sNombre, filesToAttach);
                 }
                 else
                 {
                     server.AttachDatabase(sNombreBase, filesToAttach);
                 }
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error adjuntando base :" + sRutaBaseOrigen + " " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -161,10 +151,9 @@ namespace LanraFen
             {
                 server.ConnectionContext.Connect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;
@@ -175,10 +164,9 @@ namespace LanraFen
                 // reported as a drop error.
                 server.Databases[sNombreBase].Drop();
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error borrando base :" + sNombreBase + " " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -199,10 +187,9 @@ namespace LanraFen
             {
                 server.ConnectionContext.Connect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;
@@ -215,10 +202,9 @@ namespace LanraFen
                 // false means statistics are not updated before detaching.
                 server.DetachDatabase(sNombreBase, false);
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error separando base :" + sNombreBase + " " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -239,25 +225,24 @@ namespace LanraFen
             {
                 server.ConnectionContext.Connect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;
             }
             try
             {
-                Restore restore;
                 // Directory of the backup file including the trailing backslash, e.g.
                 // "C:\Bak\Ventas.bak" gives "C:\Bak\". Relocated files are placed there.
-                string str3 = Conversions.ToString(Strings.Mid(sRutaBaseOrigen, 1, Strings.InStrRev(sRutaBaseOrigen, @"\", -1, CompareMethod.Binary)));
-                string str4 = Conversions.ToString(Strings.Mid(sRutaBaseOrigen, checked(Strings.InStrRev(sRutaBaseOrigen, @"\", -1, CompareMethod.Binary) + 1)));
+                string sCarpeta = Strings.Mid(sRutaBaseOrigen, 1, Strings.InStrRev(sRutaBaseOrigen, @"\"));
+                string sNombreCopia = Strings.Mid(sRutaBaseOrigen, Strings.InStrRev(sRutaBaseOrigen, @"\") + 1);
                 // Backup file name without its four-character extension; this is used to find an
                 // existing database of that name whose file names are reused.
-                str4 = Conversions.ToString(Strings.Mid(str4, 1, checked(Strings.Len(str4) - 4)));
-                (restore = new Restore()).Devices.AddDevice(sRutaBaseOrigen, DeviceType.File);
+                sNombreCopia = Strings.Mid(sNombreCopia, 1, Strings.Len(sNombreCopia) - 4);
+                Restore restore = new Restore();
+                restore.Devices.AddDevice(sRutaBaseOrigen, DeviceType.File);
                 restore.Database = sNombreBase;
                 // ReplaceDatabase lets the restore overwrite an existing database named
                 // sNombreBase.
@@ -266,9 +251,9 @@ namespace LanraFen
                 // Files are relocated only when the backup path does not contain the target name
                 // (case-sensitive). Otherwise the restore keeps the file locations stored in the
                 // backup.
-                if (Strings.InStr(sRutaBaseOrigen, sNombreBase, CompareMethod.Binary) == 0)
+                if (Strings.InStr(sRutaBaseOrigen, sNombreBase) == 0)
                 {
-                    Database database = server.Databases[str4];
+                    Database database = server.Databases[sNombreCopia];
                     // If no database matches the backup file's base name, nothing is relocated and
                     // the restore uses the backup's own file paths.
                     if (database != null)
@@ -276,21 +261,20 @@ namespace LanraFen
                         // Only the first data file of the first filegroup and the first log file
                         // are moved; the logical names come from the live database, so they must
                         // match the logical names inside the backup.
-                        string shortFileName = database.FileGroups[0].Files[0].Name;
-                        string logName = database.LogFiles[0].Name;
+                        string sNombreDatos = database.FileGroups[0].Files[0].Name;
+                        string sNombreLog = database.LogFiles[0].Name;
                         // Recovery is run so the restored database comes online rather than
                         // staying in restoring state.
                         restore.NoRecovery = false;
-                        restore.RelocateFiles.Add(new RelocateFile(shortFileName, str3 + sNombreBase + ".mdf"));
-                        restore.RelocateFiles.Add(new RelocateFile(logName, str3 + sNombreBase + "_log.ldf"));
+                        restore.RelocateFiles.Add(new RelocateFile(sNombreDatos, sCarpeta + sNombreBase + ".mdf"));
+                        restore.RelocateFiles.Add(new RelocateFile(sNombreLog, sCarpeta + sNombreBase + "_log.ldf"));
                     }
                 }
                 restore.SqlRestore(server);
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error restaurando copia de la base :" + sRutaBaseOrigen + " " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -311,10 +295,9 @@ namespace LanraFen
             {
                 server.ConnectionContext.Connect();
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                 ProjectData.ClearProjectError();
                 return str;
@@ -328,10 +311,9 @@ namespace LanraFen
                 backup.Action = BackupActionType.Database;
                 backup.SqlBackup(server);
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 server.ConnectionContext.Disconnect();
                 str = "#Error realizando copia de la base :" + sNombreBase + " " + exception.Message;
                 ProjectData.ClearProjectError();
@@ -347,40 +329,26 @@ namespace LanraFen
         /// </summary>
         public string ServidoresSQL()
         {
-            IEnumerator enumerator = null;
             string str;
-            string str2 = "";
+            string sLista = "";
             try
             {
                 // false asks for network servers as well as local ones; the scan relies on network
                 // broadcasts and may miss servers.
-                enumerator = SmoApplication.EnumAvailableSqlServers(false).Rows.GetEnumerator();
-                try
+                foreach (DataRow drFila in SmoApplication.EnumAvailableSqlServers(false).Rows)
                 {
-                    while (enumerator.MoveNext())
-                    {
-                        DataRow current = (DataRow)enumerator.Current;
-                        // A row with a DBNull or empty Instance is a default instance and is
-                        // listed by server name alone.
-                        string str3 = !(current["Instance"] == DBNull.Value) & (Strings.Len(current["Instance"].ToString()) > 0) ? (current["Server"].ToString() + @"\" + current["Instance"].ToString()) : current["Server"].ToString();
-                        // A comma is added only before the second and later entries, so the result
-                        // has no leading or trailing comma.
-                        str2 = Conversions.ToString(Operators.AddObject(str2, Interaction.IIf(Strings.Len(str2) > 0, "," + str3, str3)));
-                    }
+                    // A row with a DBNull or empty Instance is a default instance and is
+                    // listed by server name alone.
+                    string sServidor = !(drFila["Instance"] == DBNull.Value) & (Strings.Len(drFila["Instance"].ToString()) > 0) ? (drFila["Server"].ToString() + @"\" + drFila["Instance"].ToString()) : drFila["Server"].ToString();
+                    // A comma is added only before the second and later entries, so the result
+                    // has no leading or trailing comma.
+                    sLista += Strings.Len(sLista) > 0 ? "," + sServidor : sServidor;
                 }
-                finally
-                {
-                    if (enumerator is IDisposable)
-                    {
-                        ((IDisposable)enumerator).Dispose();
-                    }
-                }
-                str = str2;
+                str = sLista;
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception exception = exception1;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con servidores: " + exception.Message;
                 ProjectData.ClearProjectError();
             }
@@ -393,9 +361,8 @@ namespace LanraFen
         /// </summary>
         public string BasesSQL(string sServidor, string sUsuario, string sPass = "")
         {
-            IEnumerator enumerator = null;
             string str;
-            string str2 = "";
+            string sLista = "";
             Server server = new Server();
             try
             {
@@ -407,40 +374,26 @@ namespace LanraFen
                 {
                     server.ConnectionContext.Connect();
                 }
-                catch (Exception exception1)
+                catch (Exception exception)
                 {
-                    ProjectData.SetProjectError(exception1);
-                    Exception exception = exception1;
+                    ProjectData.SetProjectError(exception);
                     str = "#Error conectando con servidor :" + sServidor + " " + exception.Message;
                     ProjectData.ClearProjectError();
                     return str;
                 }
-                try
+                foreach (Database oDatabase in server.Databases)
                 {
-                    enumerator = server.Databases.GetEnumerator();
-                    while (enumerator.MoveNext())
-                    {
-                        Database current = (Database)enumerator.Current;
-                        // Uses the same comma joining as ServidoresSQL; a database name that
-                        // contains a comma would be split wrongly by a caller that splits on
-                        // commas.
-                        str2 = Conversions.ToString(Operators.AddObject(str2, Interaction.IIf(Strings.Len(str2) > 0, "," + current.Name, current.Name)));
-                    }
-                }
-                finally
-                {
-                    if (enumerator is IDisposable)
-                    {
-                        ((IDisposable)enumerator).Dispose();
-                    }
+                    // Uses the same comma joining as ServidoresSQL; a database name that
+                    // contains a comma would be split wrongly by a caller that splits on
+                    // commas.
+                    sLista += Strings.Len(sLista) > 0 ? "," + oDatabase.Name : oDatabase.Name;
                 }
                 server.ConnectionContext.Disconnect();
-                str = str2;
+                str = sLista;
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                ProjectData.SetProjectError(exception2);
-                Exception exception = exception2;
+                ProjectData.SetProjectError(exception);
                 str = "#Error conectando con bases: " + exception.Message;
                 ProjectData.ClearProjectError();
             }
