@@ -4,8 +4,9 @@ Imports Microsoft.SqlServer.Management.Smo
 Imports Xunit
 
 ''' <summary>
-''' frmINI's server, database, store and till fields (jobs S1 to S4, and S0's names) against the SQL
-''' Server stand-in that the test command starts; each test attaches its own small database.
+''' frmINI's server, database, store and till fields, and the names it shows for the saved store and
+''' till, against the SQL Server stand-in that the test command starts; each test attaches its own
+''' small database.
 ''' </summary>
 Public Class FrmINIBaseDeDatosTests
   Implements IDisposable
@@ -52,7 +53,7 @@ Public Class FrmINIBaseDeDatosTests
   End Function
 
   <Fact>
-  Public Sub S1_EnteringTheServerFieldListsTheServer()
+  Public Sub EnteringTheServerFieldListsTheServer()
     Iniciar(Sub(frm)
               Entrar(frm.cbServidor)
               Assert.Equal({Servidor}, Lista(frm.cbServidor))
@@ -60,7 +61,7 @@ Public Class FrmINIBaseDeDatosTests
   End Sub
 
   <Fact>
-  Public Sub S2_EnteringTheDatabaseFieldListsTheDatabasesButMaster()
+  Public Sub EnteringTheDatabaseFieldListsTheDatabasesButMaster()
     Iniciar(Sub(frm)
               Conectar(frm)
               Entrar(frm.cbBases)
@@ -70,7 +71,7 @@ Public Class FrmINIBaseDeDatosTests
   End Sub
 
   <Fact>
-  Public Sub S2_WithAWrongPasswordShowsTheErrorAndGoesOn()
+  Public Sub TheDatabaseFieldWithAWrongPasswordShowsTheErrorAndGoesOn()
     Dim frm As frmINI = Iniciar(Sub(f)
                                   Conectar(f, "mala")
                                   Entrar(f.cbBases)
@@ -81,7 +82,7 @@ Public Class FrmINIBaseDeDatosTests
   End Sub
 
   <Fact>
-  Public Sub S3_EnteringTheStoreFieldListsTheStores()
+  Public Sub EnteringTheStoreFieldListsTheStores()
     Iniciar(Sub(frm)
               Conectar(frm)
               frm.cbBases.Text = sBase
@@ -91,7 +92,7 @@ Public Class FrmINIBaseDeDatosTests
   End Sub
 
   <Fact>
-  Public Sub S4_EnteringTheTillFieldListsTheTillsOfTheStore()
+  Public Sub EnteringTheTillFieldListsTheTillsOfTheStore()
     Iniciar(Sub(frm)
               Conectar(frm)
               frm.cbBases.Text = sBase
@@ -107,7 +108,7 @@ Public Class FrmINIBaseDeDatosTests
   End Sub
 
   <Fact>
-  Public Sub S0_ShowsTheSavedStoreAndTillWithTheirNames()
+  Public Sub ShowsTheSavedStoreAndTillWithTheirNames()
     File.WriteAllLines(Ini, {"[UltimaEmpresa]", "Servidor=" & Servidor, "Usuario=sa", "Password=sa", "BaseDeDatos=" & sBase,
                              "[Tienda]", "NumeroDeTienda=1", "[Caja]", "NumeroDeCaja=2", "Resolucion=1024x768"})
     Iniciar(Sub(frm)

@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>frmINI as the program opens it (jobs S0, S5 to S8), with no database behind it.</summary>
+''' <summary>frmINI as the program opens it, with no database behind it.</summary>
 Public Class FrmINITests
   Implements IDisposable
 
@@ -13,7 +13,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S0_OpensWithTranslatedTextsAndImages_AndEmptyFieldsWithoutIni()
+  Public Sub OpensWithTranslatedTextsAndImages_AndEmptyFieldsWithoutIni()
     Iniciar(Sub(frm)
               Assert.Equal("Configuración del TPV", frm.Text)
               Assert.Equal("Salir (Esc)", frm.pnbSalir.Text)
@@ -26,7 +26,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S0_FillsTheFieldsFromTheIni()
+  Public Sub FillsTheFieldsFromTheIni()
     File.WriteAllLines(Ini, {"[UltimaEmpresa]", "Servidor=localhost\SQLEXPRESS", "Usuario=sa", "Password=sa", "BaseDeDatos=NoExiste",
                              "[Tienda]", "NumeroDeTienda=1", "[Caja]", "NumeroDeCaja=2", "Resolucion=800x600"})
     Iniciar(Sub(frm)
@@ -41,7 +41,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S5_ListsTheDisplayModeOnce()
+  Public Sub ListsTheDisplayModeOnce()
     Iniciar(Sub(frm)
               Entrar(frm.cbResolucion)
               Dim sModo As String = Screen.PrimaryScreen.Bounds.Width & "x" & Screen.PrimaryScreen.Bounds.Height
@@ -50,7 +50,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S6_WithoutTillShowsAnError_AndSavesNothing()
+  Public Sub AcceptWithoutTillShowsAnError_AndSavesNothing()
     Dim frm As frmINI = Iniciar(Sub(f)
                                   f.cbTiendas.Text = "1 - Centro"
                                   Pulsar(f, Keys.F12)
@@ -61,7 +61,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S6_SavesEveryValue_AndClosesWithOK()
+  Public Sub AcceptSavesEveryValue_AndClosesWithOK()
     Dim frm As frmINI = Iniciar(Sub(f)
                                   f.cbServidor.Text = "localhost\SQLEXPRESS"
                                   f.txUsuario.Text = "sa"
@@ -79,7 +79,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S7_EscClosesWithCancel_AndSavesNothing()
+  Public Sub EscClosesWithCancel_AndSavesNothing()
     Dim frm As frmINI = Iniciar(Sub(f)
                                   f.cbTiendas.Text = "1 - Centro"
                                   f.cbCajas.Text = "2 - Caja 2"
@@ -91,7 +91,7 @@ Public Class FrmINITests
   End Sub
 
   <Fact>
-  Public Sub S8_ChangingAFieldClearsTheFieldsThatDependOnIt()
+  Public Sub ChangingAFieldClearsTheFieldsThatDependOnIt()
     Iniciar(Sub(frm)
               For Each combo As DevExpress.XtraEditors.ComboBoxEdit In {frm.cbServidor, frm.cbBases, frm.cbTiendas, frm.cbCajas}
                 combo.Properties.Items.Add("listado")
