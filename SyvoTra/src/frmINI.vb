@@ -13,17 +13,16 @@ Public Class frmINI
   ''' <remarks></remarks>
   Private Sub CargarServidoresSQL()
     Dim drFila As DataRow
-    Dim dtPartial As Data.DataTable
-    Dim sCadena As String = ""
+    Dim dtServidores As Data.DataTable
     Dim sValor As String
 
     Try
 
-      dtPartial = Microsoft.SqlServer.Management.Smo.SmoApplication.EnumAvailableSqlServers(False)
+      dtServidores = Microsoft.SqlServer.Management.Smo.SmoApplication.EnumAvailableSqlServers(False)
 
       cbServidor.Properties.Items.Clear()
 
-      For Each drFila In dtPartial.Rows
+      For Each drFila In dtServidores.Rows
         If (Not drFila("Instance") Is DBNull.Value) And drFila("Instance").ToString.Length > 0 Then
           'Servidor con instancia
           sValor = drFila("Server").ToString & "\" & drFila("Instance").ToString
@@ -164,7 +163,7 @@ Public Class frmINI
     Dim SqlConnection As SqlConnection
     Dim StrSql As String = "SELECT NombreCaja FROM Cajas WHERE NumeroDeTienda=" & Aplicacion.intNumeroDeTienda & " AND NumeroDeCaja=" & Aplicacion.intNumeroDeCaja
     Dim Conexion As String
-    Dim obj As String
+    Dim sNombre As String
     Dim ex As Exception
 
     Conexion = "Initial Catalog=" & cbBases.Text & ";Data Source=" & cbServidor.Text & _
@@ -174,9 +173,9 @@ Public Class frmINI
     SqlCmd = New SqlCommand(StrSql, SqlConnection)
     Try
       SqlConnection.Open()
-      obj = CStr(SqlCmd.ExecuteScalar())
+      sNombre = CStr(SqlCmd.ExecuteScalar())
       SqlConnection.Close()
-      NombreCaja = obj
+      NombreCaja = sNombre
     Catch ex
       NombreCaja = ""
     End Try
@@ -192,7 +191,7 @@ Public Class frmINI
     Dim SqlConnection As SqlConnection
     Dim StrSql As String = "SELECT Nombre FROM Tiendas WHERE NumeroDeTienda=" & Aplicacion.intNumeroDeTienda
     Dim Conexion As String
-    Dim obj As String
+    Dim sNombre As String
     Dim ex As Exception
 
     Conexion = "Initial Catalog=" & cbBases.Text & ";Data Source=" & cbServidor.Text & _
@@ -202,9 +201,9 @@ Public Class frmINI
     SqlCmd = New SqlCommand(StrSql, SqlConnection)
     Try
       SqlConnection.Open()
-      obj = CStr(SqlCmd.ExecuteScalar())
+      sNombre = CStr(SqlCmd.ExecuteScalar())
       SqlConnection.Close()
-      NombreTienda = obj
+      NombreTienda = sNombre
     Catch ex
       NombreTienda = ""
     End Try

@@ -17,10 +17,9 @@ namespace LanraFen.My.Resources
         {
             get
             {
-                if (object.ReferenceEquals((object)resourceMan, (object)null))
+                if (object.ReferenceEquals(resourceMan, null))
                 {
-                    ResourceManager manager = new ResourceManager("LanraFen.Resources", typeof(Resources).Assembly);
-                    resourceMan = manager;
+                    resourceMan = new ResourceManager("LanraFen.Resources", typeof(Resources).Assembly);
                 }
                 return resourceMan;
             }
